@@ -146,7 +146,7 @@ Public Class ctlView3Diff
         End If
         ' When Delta is checked, only mismatches are rendered. The colour names tie each side to
         ' its colour in the list.
-        Me.mDiffObjects(cur).Mismatches2HTMLBelow(strW, Me.rbtDelta.Checked, Me.CList(Me.mIndex1(cur)).Name, Me.CList(Me.mIndex2(cur)).Name)
+        Me.mDiffObjects(cur).Mismatches2HTMLBelow(strW, Me.rbtDelta.Checked, Me.CFromIndex(Me.mIndex1(cur)).Name, Me.CFromIndex(Me.mIndex2(cur)).Name)
         Dim myTextDoc As New com.sap.bi.et.common.BExXMLServices.BExTextDoc(strW)
         Me.ctlDiff.BExBrowserInplace1.Navigate(myTextDoc.AsLocalURL, False)
     End Sub
@@ -156,6 +156,7 @@ Public Class ctlView3Diff
     ''' 0&lt;&gt;3, 1&lt;&gt;2, 1&lt;&gt;3, 2&lt;&gt;3.
     ''' </summary>
     Private Sub FillLabels()
+        Me.cmbDiff.Items.Clear()
         If Me.Texts Is Nothing OrElse Me.Texts.Length = 0 Then
             Exit Sub
         End If
@@ -175,7 +176,6 @@ Public Class ctlView3Diff
             End If
         Next i
 
-        Me.cmbDiff.Items.Clear()
         ' n*n slots is more than the n(n-1)/2 pairs, so every item index fits. With 4 labels there
         ' are 16 slots for 6 pairs.
         ReDim Me.mIndex1(Me.Labels.Length * Me.Labels.Length - 1)
@@ -222,10 +222,11 @@ Public Class ctlView3Diff
         End If
     End Sub
     ''' <summary>
-    ''' Double-click cycles through the items (0, 1, 2, then back to 0).
+    ''' Double-click steps to the next item and wraps to the first after the last (three-way: 0,
+    ''' 1, 2, then back to 0).
     ''' </summary>
     Private Sub cmbDiff_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbDiff.DoubleClick
-        If Me.cmbDiff.SelectedIndex = cmbDiffIndexes.Orig2Parse Then
+        If Me.cmbDiff.SelectedIndex = Me.cmbDiff.Items.Count - 1 Then
             Me.cmbDiff.SelectedIndex = cmbDiffIndexes.Edit2Parse
         Else
             Me.cmbDiff.SelectedIndex += 1
@@ -274,7 +275,7 @@ Public Class ctlView3Diff
             e.Graphics.FillRectangle(New System.Drawing.Drawing2D.LinearGradientBrush(e.Bounds, Me.CFromIndex(Me.mIndex1(e.Index)), Me.CFromIndex(Me.mIndex2(e.Index)), 0), New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
 
             Me.DrawStringCentered(e, aText)
-        Else
+        ElseIf Me.cmbDiff.SelectedIndex >= 0 Then
             e.Graphics.FillRectangle(New System.Drawing.Drawing2D.LinearGradientBrush(e.Bounds, Me.CFromIndex(Me.mIndex1(Me.cmbDiff.SelectedIndex)), Me.CFromIndex(Me.mIndex2(Me.cmbDiff.SelectedIndex)), 0), New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
             Me.DrawStringCentered(e, Me.cmbDiff.SelectedText)
 
