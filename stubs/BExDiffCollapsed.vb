@@ -17,23 +17,23 @@ Namespace Global.com.sap.bi.et.BExDiff
             writer.WriteLine(".text1{background-color:" & colour1 & "} .text2{background-color:" & colour2 & "}</style></head><body>")
             Dim a As Integer = 0
             For Each block As DiffPlex.Model.DiffBlock In mResult.DiffBlocks
-                WriteLines(writer, If(deltaOnly, Nothing, ""), mResult.PiecesOld, a, block.DeleteStartA - a)
+                If Not deltaOnly Then
+                    WriteLines(writer, "", mResult.PiecesOld, a, block.DeleteStartA - a)
+                End If
                 WriteLines(writer, "text1", mResult.PiecesOld, block.DeleteStartA, block.DeleteCountA)
                 WriteLines(writer, "text2", mResult.PiecesNew, block.InsertStartB, block.InsertCountB)
                 a = block.DeleteStartA + block.DeleteCountA
             Next
-            WriteLines(writer, If(deltaOnly, Nothing, ""), mResult.PiecesOld, a, mResult.PiecesOld.Count - a)
+            If Not deltaOnly Then
+                WriteLines(writer, "", mResult.PiecesOld, a, mResult.PiecesOld.Count - a)
+            End If
             writer.WriteLine("</body></html>")
         End Sub
 
         ''' <summary>
-        ''' Writes count lines from start, each in a div of the given class; a cssClass of Nothing
-        ''' writes none.
+        ''' Writes count lines from start, each in a div of the given class.
         ''' </summary>
         Private Sub WriteLines(ByVal writer As System.IO.TextWriter, ByVal cssClass As String, ByVal lines As IList(Of String), ByVal start As Integer, ByVal count As Integer)
-            If cssClass Is Nothing Then
-                Exit Sub
-            End If
             For i As Integer = start To start + count - 1
                 writer.WriteLine("<div class=""" & cssClass & """>" & System.Net.WebUtility.HtmlEncode(lines(i)) & "</div>")
             Next
