@@ -36,6 +36,14 @@ Public Class FrmDiffTests
         Return CType(Find(frm, "cmbDiff"), ComboBox)
     End Function
 
+    ''' <summary>
+    ''' The page shows the pair's two colours and the first text's line above the second's.
+    ''' </summary>
+    Private Shared Sub AssertShowsPair(ByVal frm As Form, ByVal colour1 As String, ByVal colour2 As String, ByVal line1 As String, ByVal line2 As String)
+        Assert.Contains(".text1{background-color:" & colour1 & "} .text2{background-color:" & colour2 & "}", Page(frm))
+        Assert.Contains("<div class=""text1"">" & line1 & "</div>" & vbLf & "<div class=""text2"">" & line2 & "</div>", Page(frm))
+    End Sub
+
     Private Shared Sub Raise(ByVal ctl As Control, ByVal method As String, ByVal e As EventArgs)
         ctl.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, {e})
     End Sub
@@ -44,8 +52,7 @@ Public Class FrmDiffTests
     Public Sub ThreeWayShowsOriginalAgainstParsedFirst()
         Using frm As frmDiff = Shown(ThreeWay())
             Assert.Equal(2, List(frm).SelectedIndex)
-            Assert.Contains(".text1{background-color:PaleTurquoise} .text2{background-color:PaleGreen}", Page(frm))
-            Assert.Contains("<div class=""text1"">orig</div>" & vbLf & "<div class=""text2"">parse</div>", Page(frm))
+            AssertShowsPair(frm, "PaleTurquoise", "PaleGreen", "orig", "parse")
         End Using
     End Sub
 
@@ -53,8 +60,7 @@ Public Class FrmDiffTests
     Public Sub ChoosingAPairShowsItsDiff()
         Using frm As frmDiff = Shown(ThreeWay())
             List(frm).SelectedIndex = 1
-            Assert.Contains(".text1{background-color:Moccasin} .text2{background-color:PaleTurquoise}", Page(frm))
-            Assert.Contains("<div class=""text1"">edit</div>" & vbLf & "<div class=""text2"">orig</div>", Page(frm))
+            AssertShowsPair(frm, "Moccasin", "PaleTurquoise", "edit", "orig")
         End Using
     End Sub
 
@@ -83,10 +89,9 @@ Public Class FrmDiffTests
             Shown(frm)
             Assert.Equal({"A <> Text_1", "A <> Text_2", "Text_1 <> Text_2"}, List(frm).Items.Cast(Of String)())
             Assert.Equal(0, List(frm).SelectedIndex)
-            Assert.Contains("<div class=""text1"">orig</div>" & vbLf & "<div class=""text2"">edit</div>", Page(frm))
+            AssertShowsPair(frm, "Moccasin", "PaleTurquoise", "orig", "edit")
             List(frm).SelectedIndex = 2
-            Assert.Contains(".text1{background-color:PaleTurquoise} .text2{background-color:PaleGreen}", Page(frm))
-            Assert.Contains("<div class=""text1"">edit</div>" & vbLf & "<div class=""text2"">parse</div>", Page(frm))
+            AssertShowsPair(frm, "PaleTurquoise", "PaleGreen", "edit", "parse")
         End Using
     End Sub
 
