@@ -46,7 +46,7 @@ Public Class ctlView3Diff
     ''' </summary>
     Private CList() As Color = {Color.Moccasin, Color.PaleTurquoise, Color.PaleGreen, _
         Color.LightBlue, Color.Lavender, Color.Olive, Color.Orange, _
-        Color.LightBlue, Color.Yellow, Color.YellowGreen, _
+        Color.LightPink, Color.Yellow, Color.YellowGreen, _
     Color.Magenta, Color.Maroon, Color.MediumAquamarine}
 #End Region 'Private
 
@@ -124,8 +124,9 @@ Public Class ctlView3Diff
     End Sub
     Private Sub RefreshDiffNWay()
         Dim strW As New System.IO.StringWriter
-        ' With no texts, nothing is rendered and the browser keeps its current page.
-        If Me.Texts Is Nothing OrElse Me.Texts.Length = 0 Then
+        ' With fewer than two texts there is no pair, so nothing is rendered and the browser keeps
+        ' its current page.
+        If Me.Texts Is Nothing OrElse Me.Texts.Length < 2 Then
             Exit Sub
         End If
         If Me.Labels Is Nothing OrElse Me.Texts.Length < Me.Labels.Length Then

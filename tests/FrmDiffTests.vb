@@ -144,19 +144,21 @@ Public Class FrmDiffTests
     End Sub
 
     <Fact>
-    Public Sub NWayWithNoTextsShowsNothingAndDoesNotThrow()
+    Public Sub NWayWithNoPairShowsNothingAndDoesNotThrow()
         Dim thrown As Exception = Nothing
         Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) thrown = e.Exception
         AddHandler Application.ThreadException, handler
         Try
-            Using frm As New frmDiff
-                frm.Diff(New String() {}, Nothing)
-                Shown(frm).Refresh()
-                List(frm).DroppedDown = True
-                Application.DoEvents()
-                Assert.Equal("", Page(frm))
-                Assert.Empty(List(frm).Items)
-            End Using
+            For Each texts As String() In {New String() {}, New String() {Orig}}
+                Using frm As New frmDiff
+                    frm.Diff(texts, Nothing)
+                    Shown(frm).Refresh()
+                    List(frm).DroppedDown = True
+                    Application.DoEvents()
+                    Assert.Equal("", Page(frm))
+                    Assert.Empty(List(frm).Items)
+                End Using
+            Next
         Finally
             RemoveHandler Application.ThreadException, handler
         End Try
