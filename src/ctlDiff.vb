@@ -11,7 +11,7 @@ Public Class CtlDiff
     ''' Navigates the browser to about:blank on load so it shows an empty page until a diff document
     ''' is loaded.
     ''' </summary>
-    Private Sub BExBrowserInplace1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CtlDiff_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Thread.Sleep(100)
         BExBrowserInplace1.Navigate("about:blank", False)
         Thread.Sleep(100)

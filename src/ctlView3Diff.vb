@@ -63,7 +63,7 @@ Public Class ctlView3Diff
 #End Region
 
 #Region " Construction "
-    Private Sub frmDiff_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ctlView3Diff_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 #End Region 'Construction
@@ -71,7 +71,7 @@ Public Class ctlView3Diff
     ''' The diff is recomputed each time the control becomes visible, so Mode and the texts must be
     ''' set before it is shown.
     ''' </summary>
-    Private Sub frmDiff_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
+    Private Sub ctlView3Diff_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
         If Me.Visible Then
             Me.Diff()
         End If
