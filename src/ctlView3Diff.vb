@@ -139,7 +139,6 @@ Public Class ctlView3Diff
             Me.cmbDiff.SelectedIndex = 0
             Me.mForced = False
         End If
-        Dim mNrLabels As Integer = Me.Labels.Length
         Dim cur As Integer = Me.cmbDiff.SelectedIndex
         If Me.mDiffObjects(cur) Is Nothing Then
             Me.mDiffObjects(cur) = New com.sap.bi.et.BExDiff.BExDiffCollapsed
