@@ -168,9 +168,9 @@ Public Class ctlView3Diff
             Me.Labels = CType(System.Array.CreateInstance(GetType(String), Me.Texts.Length), String())
             System.Array.Copy(labels_old, Me.Labels, labels_old.Length)
         End If
-        Dim NrLabels As Integer = Me.Labels.Length - 1
+        Dim LastLabel As Integer = Me.Labels.Length - 1
         Dim i As Integer
-        For i = 0 To NrLabels
+        For i = 0 To LastLabel
             If Me.Labels(i) Is Nothing OrElse Me.Labels(i) = String.Empty Then
                 Me.Labels(i) = "Text_" & i.ToString
             End If
@@ -181,8 +181,8 @@ Public Class ctlView3Diff
         ReDim Me.mIndex1(Me.Labels.Length * Me.Labels.Length - 1)
         ReDim Me.mIndex2(Me.Labels.Length * Me.Labels.Length - 1)
         ReDim Me.mDiffObjects(Me.Labels.Length * Me.Labels.Length - 1)
-        For i = 0 To NrLabels - 1
-            For j As Integer = i + 1 To NrLabels
+        For i = 0 To LastLabel - 1
+            For j As Integer = i + 1 To LastLabel
                 Me.cmbDiff.Items.Add(Me.Labels(i) & " <> " & Me.Labels(j))
                 Me.mIndex1(Me.cmbDiff.Items.Count - 1) = i
                 Me.mIndex2(Me.cmbDiff.Items.Count - 1) = j
