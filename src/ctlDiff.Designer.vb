@@ -18,7 +18,6 @@ Partial Class CtlDiff
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
-        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(CtlDiff))
         Me.BExBrowserInplace1 = New com.sap.bi.et.common.BExHTMLBrowser.BExHTMLBrowser4()
         Me.SuspendLayout()
         '
